@@ -214,7 +214,7 @@ Public Class Config
             End If
         End If
 
-        If AM.GetLanguage = Language.GER Then
+        If AM.GetLanguage = enumActVersion.German Then
             TrueLabel = INIRead("Config", "True", "Ja")
             FalseLabel = INIRead("Config", "False", "Nein")
         Else

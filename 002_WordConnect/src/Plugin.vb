@@ -19,7 +19,7 @@ Public Class Plugin
     End Sub
     Public Sub ButtonClick(ByVal Text As String)
         If AM.gLicenser.KeyNotValid = True Then
-            If AM.GetLanguage() = Act.UI.Language.Deutsch Then
+            If AM.GetLanguage() = enumActVersion.German Then
                 MsgBox("Ihre Word-Connect Lizenz ist für diese Act Version nicht gültig. Bitte aktualisieren Sie Ihre Lizenz bei Ihrem Händler.", MsgBoxStyle.Exclamation, "Word-Connect")
             Else
                 MsgBox("Your Word-Connect license is not valid for this Act version. Please upgrade your license by your local dealer.", MsgBoxStyle.Exclamation, "Word-Connect")

@@ -53,7 +53,7 @@ Public Class formEditor
 	End Sub
 
 	Private Sub formEditor_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
-		If (AM.GetLanguage <> ActLanguages.German) Then
+		If (AM.GetLanguage <> enumActVersion.German) Then
 			Me.optContact.Text = "Contact"
 			Me.optLabel.Text = "Label"
 			Me.optMyRecord.Text = "My record"
@@ -112,7 +112,7 @@ Public Class formEditor
 			' Hidden, but its value is still read on double-click.
 			.RootTable.Columns("RealName").Visible = False
 			.RootTable.SortKeys.Add(New GridEXSortKey(Grid.RootTable.Columns("DisplayName"), Janus.Windows.GridEX.SortOrder.Ascending))
-			If (AM.GetLanguage = ActLanguages.German) Then
+			If (AM.GetLanguage = enumActVersion.German) Then
 				.RootTable.Columns("DisplayName").Caption = "Feldname"
 			Else
 				.RootTable.Columns("DisplayName").Caption = "Fieldname"

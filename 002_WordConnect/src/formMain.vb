@@ -57,7 +57,7 @@ Public Class formMain
 
         ' Only the header of column 0 is localized. Column 1 must stay the full path, because it
         ' is hidden below and read back by index in Grid_Click.
-        If Not AM.GetLanguage = ActManager.enumLanguage.German Then
+        If Not AM.GetLanguage = enumActVersion.German Then
             fileDataTable.Columns.Add("Templates", GetType(String))
             fileDataTable.Columns.Add("Filename", GetType(String))
         Else
@@ -104,7 +104,7 @@ Public Class formMain
         AM.EmbSubjects = New ArrayList
 
         If Me.txtTemplate.Text = "" Then
-            If AM.GetLanguage = ActManager.enumLanguage.German Then
+            If AM.GetLanguage = enumActVersion.German Then
                 MsgBox("Sie müssen eine Vorlage auswählen.")
             Else
                 MsgBox("Please select a template.")
@@ -113,7 +113,7 @@ Public Class formMain
         End If
         Dim objInfo As New IO.FileInfo(Me.txtTemplate.Text)
         If Not objInfo.Exists Then
-            If AM.GetLanguage = ActManager.enumLanguage.German Then
+            If AM.GetLanguage = enumActVersion.German Then
                 MsgBox("Vorlage existiert nicht.")
             Else
                 MsgBox("Template don't exists.")
@@ -142,7 +142,7 @@ Public Class formMain
 
                 AM.App.Activate()
 
-                If AM.GetLanguage = ActManager.enumLanguage.German Then
+                If AM.GetLanguage = enumActVersion.German Then
                     Me.Focus()
                     ' Switching TopMost on and off brings the dialog in front of the application
                     ' activated above, so the question box can be seen, without leaving the dialog
@@ -377,7 +377,7 @@ Public Class formMain
 
     Private Sub EnterPassword()
         Dim PW As String
-        If AM.GetLanguage = ActManager.enumLanguage.German Then
+        If AM.GetLanguage = enumActVersion.German Then
             PW = InputBox("Bitte geben Sie Ihr Act7 Passwort ein" & ChrW(10) & "(Wird für das Anlegen der Protokolle benötigt.).", "Word Connect")
         Else
             PW = InputBox("Please enter your Act7 password" & ChrW(10) & "(Will be used for creating the history entries).", "Word Connect")
@@ -434,7 +434,7 @@ Public Class formMain
         End If
 
         Language = "D"
-        If Not AM.GetLanguage = ActManager.enumLanguage.German Then
+        If Not AM.GetLanguage = enumActVersion.German Then
             Language = "E"
             optAllContacts.Text = "All contacts"
             optCurrentContact.Text = "Current contact"
