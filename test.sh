@@ -12,7 +12,7 @@ for dll in */tests/bin/Debug/net48/*.Tests.dll; do
     dir=$(dirname "$dll")
     # The runner is copied beside the tests, so that Application.StartupPath is the tests' folder.
     cp "$runner"/* "$dir"/
-    out=$(cd "$dir" && xvfb-run -a mono xunit.console.exe "$(basename "$dll")" -noshadow 2>&1)
+    out=$(cd "$dir" && timeout 1500 xvfb-run -a mono xunit.console.exe "$(basename "$dll")" -noshadow 2>&1)
     echo "$out"
     line=$(echo "$out" | grep -E "Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+, Skipped: [0-9]+" | tail -1)
     if [ -z "$line" ]; then
