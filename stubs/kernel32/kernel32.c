@@ -3,6 +3,8 @@
  * (GetPrivateProfileStringA, WritePrivateProfileStringA). Mono sends the calls here through the
  * dllmap in WordConnect.dll.config. INI layout: "[Section]" lines and "Key=Value" lines; sections
  * and keys match without regard to case; backslashes in the file name are path separators.
+ * Mono hands "Ansi" strings over as UTF-8, so the length returned counts characters, not bytes, as
+ * a caller that cuts the buffer at that length expects.
  */
 #include <stdio.h>
 #include <stdlib.h>
@@ -101,7 +103,8 @@ int GetPrivateProfileStringA(const char *section, const char *key, const char *d
     const char *src = def ? def : "";
     size_t len = strlen(src);
     long value, section_end;
-    size_t value_len;
+    size_t value_len, i;
+    int chars = 0;
     if (text && find_key(text, section, key, &value, &value_len, &section_end) >= 0) {
         src = text + value;
         len = value_len;
@@ -110,12 +113,18 @@ int GetPrivateProfileStringA(const char *section, const char *key, const char *d
         free(text);
         return 0;
     }
-    if (len > (size_t)size - 1)
+    if (len > (size_t)size - 1) {
         len = size - 1;
+        while (len && ((unsigned char)src[len] & 0xC0) == 0x80)
+            len--;
+    }
     memcpy(buffer, src, len);
     buffer[len] = 0;
     free(text);
-    return (int)len;
+    for (i = 0; i < len; i++)
+        if (((unsigned char)buffer[i] & 0xC0) != 0x80)
+            chars++;
+    return chars;
 }
 
 int WritePrivateProfileStringA(const char *section, const char *key, const char *value,
