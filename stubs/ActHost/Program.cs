@@ -15,6 +15,8 @@ namespace ActHost
                 Console.Error.WriteLine("usage: ActHost.exe <database.xml>");
                 return 1;
             }
+            // As a host does, an error that a plug-in lets escape is shown, and the host goes on.
+            Application.ThreadException += (sender, e) => MessageBox.Show(e.Exception.Message, "ActHost");
             HostForm.RecordInstallPath();
             var form = new HostForm(args[0]);
             form.LoadPlugins(Path.Combine(HostForm.InstallFolder, "PlugIns"));
