@@ -45,7 +45,7 @@ Public Class PluginTests
                         Names.Add(CStr(f.Grid.GetRow().Cells(0).Value))
                     Next
                     f.Grid.Row = 1
-                    GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.Grid, {EventArgs.Empty})
+                    Click(f.Grid)
                     Assert.Equal(Path.Combine(t.Templates, "Brief.adt"), f.txtTemplate.Text)
                     f.optCurrentLookUp.Checked = True
                     f.Close()

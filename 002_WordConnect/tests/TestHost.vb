@@ -61,7 +61,7 @@ Public Class TestHost
     Public Sub WhenMessage(ByVal Answer As DialogResult)
         WhenShown("MessageBoxForm",
                 Sub(f)
-                    Messages.Add(CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)))
+                    Messages.Add(CStr(PrivateField(f, "msgbox_text")))
                     f.DialogResult = Answer
                 End Sub)
     End Sub

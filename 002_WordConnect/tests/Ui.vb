@@ -21,6 +21,11 @@ Module Ui
         Raise(Text, "OnKeyPress", New KeyPressEventArgs(ChrW(13)))
     End Sub
 
+    ''' <summary>A click on the grid's current row.</summary>
+    Sub Click(ByVal Grid As Janus.Windows.GridEX.GridEX)
+        Raise(Grid, "OnClick", EventArgs.Empty)
+    End Sub
+
     ''' <summary>A double-click on the grid's current row.</summary>
     Sub DoubleClick(ByVal Grid As Janus.Windows.GridEX.GridEX)
         Raise(Grid, "OnDoubleClick", EventArgs.Empty)
