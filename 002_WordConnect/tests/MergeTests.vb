@@ -19,11 +19,16 @@ Public Class MergeTests
     End Function
 
     <Fact>
-    Public Sub CurrentContactGetsOneLetterShownInWord()
-        Using t As New TestHost(Runs.Ini("WithHistory=0"))
+    Public Sub CurrentContactGetsOneLetterShownInWordAndLogged()
+        Dim LogFile As String = Path.Combine(TestHost.PlugIns, "WordConnect.log")
+        File.Delete(LogFile)
+        Using t As New TestHost(Runs.Ini("WithHistory=0", "Log=1"))
             t.Host.ShowContact(t.Contact("Doe, Jane"))
             Assert.Equal({"Doe, LondXn"}, Letter(t, Function(f) f.optCurrentContact))
+            ' With Log=1 the run is logged beside the INI, a timestamp before each line.
+            Assert.Matches("^\d{4}-\d\d-\d\d \d\d:\d\d:\d\d Start : .*Ort\.adt\r?$", File.ReadAllLines(LogFile)(0))
         End Using
+        File.Delete(LogFile)
     End Sub
 
     <Fact>
