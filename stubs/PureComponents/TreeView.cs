@@ -76,10 +76,20 @@ namespace PureComponents.TreeView
 
         protected override void OnDrawNode(DrawTreeNodeEventArgs e)
         {
-            e.DrawDefault = true;
+            // Mono draws a selected node's text in the highlight text colour with no highlight behind
+            // it, so the selected node's text is drawn here, on the highlight.
+            bool selected = (e.State & TreeNodeStates.Selected) != 0 && (Focused || !HideSelection);
+            e.DrawDefault = !selected;
             base.OnDrawNode(e);
             if (!(e.Node is Node node) || e.Bounds.IsEmpty) return;
             var g = e.Graphics;
+            if (selected)
+            {
+                g.FillRectangle(SystemBrushes.Highlight, e.Bounds);
+                TextRenderer.DrawText(g, node.Text, node.NodeFont ?? Font, e.Bounds, SystemColors.HighlightText,
+                    TextFormatFlags.VerticalCenter | TextFormatFlags.NoPrefix | TextFormatFlags.NoPadding);
+                if (Focused) ControlPaint.DrawFocusRectangle(g, e.Bounds);
+            }
             if (CheckBoxes && !node.CheckBoxVisible)
             {
                 // Cover the check box, which lies left of the image (if any) and the text.
