@@ -19,9 +19,8 @@ namespace InstallPathRemapper
 
                 if (rootKey64 != null)
                 {
-                    // A missing value makes ToString throw, and the empty catch then leaves the
-                    // path empty so the 32-bit view is tried.
-                    installPath = rootKey64.GetValue("InstallPath").ToString();
+                    // A missing value reads as empty, so the 32-bit view is tried.
+                    installPath = rootKey64.GetValue("InstallPath", string.Empty).ToString();
                     rootKey64.Close();
                 }
             }
@@ -38,7 +37,7 @@ namespace InstallPathRemapper
                     // found nothing or failed.
                     if (installPath == string.Empty)
                     {
-                        installPath = rootKey32.GetValue("InstallPath").ToString();
+                        installPath = rootKey32.GetValue("InstallPath", string.Empty).ToString();
                     }
 
                     rootKey32.Close();
