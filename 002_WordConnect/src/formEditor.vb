@@ -172,13 +172,13 @@ Public Class formEditor
 		' A separate Try, so a failed visibility check still lets the Word-exists check run.
 		Try
 			If (Not (WM.WordExists())) Then
-				' Whoever handles CloseIt closes the form; the timer keeps running here.
+				' Whoever handles CloseIt closes the form; the timer of a closed form is not started again.
 				RaiseEvent CloseIt()
 			End If
 		Catch ex As Exception
 		End Try
 
-		Timer.Start()
+		If Not IsDisposed Then Timer.Start()
 	End Sub
 
 	Private Function CurrentCaption() As String

@@ -58,12 +58,18 @@ Public Class EditorTests
                 Sub(f)
                     f.UiButton1.PerformClick()
                     Dim First As formEditor = Application.OpenForms.OfType(Of formEditor).Single()
+                    Dim Raised As Integer = 0
+                    AddHandler First.CloseIt, Sub() Raised += 1
                     Titles.Add(WordWindows().Single().Text)
                     ' A second click while it is open only shows it again.
                     f.UiButton1.PerformClick()
                     Assert.Same(First, Application.OpenForms.OfType(Of formEditor).Single())
                     WordWindows().Single().Close()
                     WaitUntil(Function() First.IsDisposed)
+                    ' The closed editor's timer stops, so Word's end is reported once.
+                    Dim Later As Date = Now.AddSeconds(1.5)
+                    WaitUntil(Function() Now > Later)
+                    Assert.Equal(1, Raised)
                     Assert.Empty(Application.OpenForms.OfType(Of formEditor))
                     f.UiButton1.PerformClick()
                     Assert.NotSame(First, Application.OpenForms.OfType(Of formEditor).Single())
