@@ -208,7 +208,7 @@ Public Class Config
         PreStartWordPath = INIRead("Config", "PreStartWordPath", "")
         PreStartWordWait = Val(INIRead("Config", "PreStartWordWait", "5"))
         If PreStartWordPath.Trim <> "" Then
-            If Not (PreStartWordPath.StartsWith(Chr(34))) And (PreStartWordPath.EndsWith(Chr(34))) Then
+            If Not (PreStartWordPath.StartsWith(Chr(34)) And PreStartWordPath.EndsWith(Chr(34))) Then
                 PreStartWordPath = Chr(34) & PreStartWordPath & Chr(34)
                 PreStartWordPath = PreStartWordPath.Replace(Chr(34) & Chr(34), Chr(34))
             End If

@@ -58,6 +58,18 @@ Public Class ConfigTests
     End Sub
 
     <Theory>
+    <InlineData("C:\Program Files\Word.exe")>
+    <InlineData("""C:\Program Files\Word.exe""")>
+    Public Sub ThePreStartPathIsQuotedOnce(ByVal Configured As String)
+        Using t As New TestHost(TestHost.NoPicker & "PreStartWordPath=" & Configured & vbCrLf)
+            Dim AM As New WordConnect.ActManager(t.Host.App)
+            AM.Config.ReadConfig()
+
+            Assert.Equal("""C:\Program Files\Word.exe""", AM.GetWinWordPath())
+        End Using
+    End Sub
+
+    <Theory>
     <InlineData("1")>
     <InlineData("0")>
     Public Sub PasswordsAreStoredEncryptedPerDatabaseUserAndReadBack(ByVal NewCrypt As String)
