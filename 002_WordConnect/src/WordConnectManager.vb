@@ -499,7 +499,7 @@ Public Class WordConnectManager
                             Dim i As Integer
                             For i = 0 To MyReferences.Count - 1
                                 Try
-                                    Doc.VBProject.Collection(VBI).References.AddFromFile(MyReferences)
+                                    Doc.VBProject.Collection(VBI).References.AddFromFile(MyReferences(i))
                                 Catch ex As Exception
 
                                 End Try
@@ -584,6 +584,7 @@ Public Class WordConnectManager
         ' die Datenquelle anhand der Einstellung
         Dim Mutter As String = Chr(34)
         Dim Contacts As Act.Framework.Contacts.ContactList
+        Dim sw As StreamWriter = Nothing
         Try
             AM.Log("StartDataFile")
             ' Und geben unseren Progresshandler an
@@ -613,8 +614,6 @@ Public Class WordConnectManager
                     Contacts = AM.AppState.CurrentContactList
             End Select
             Me.Contacts = Contacts
-
-            Dim sw As StreamWriter
 
             ' Mode 0 uses the StreamWriter default, UTF-8 without a BOM. Any value outside 0 to 6
             ' leaves sw unset.
@@ -750,7 +749,7 @@ Public Class WordConnectManager
                             ActPhoneValue = AM.App.ActFramework.PhoneManager.GetPhoneNumberFieldDescriptor(ActField.Replace("___", ".")).GetValue(oContact)
                             ActFieldValue = AM.GetFormattedPhoneNumber(ActPhoneValue)
                         ElseIf ContactFieldDesc.ACTFieldType = Database.FieldDataType.DateTime Then
-                            ActFieldValue = FormatDateTime(ContactFieldDesc.GetValue(oContact), DateFormat.ShortTime)
+                            ActFieldValue = FormatDateTime(ContactFieldDesc.GetValue(oContact), DateFormat.ShortDate)
                         ElseIf ContactFieldDesc.ACTFieldType = Database.FieldDataType.Logical Then
                             If AM.nz(ContactFieldDesc.GetValue(oContact), False) = True Then
                                 ActFieldValue = AM.Config.TrueLabel
@@ -818,6 +817,7 @@ myLabel3:
             ' anyway.
             MsgBox("### CDF -> " & ex.Message)
             AM.Log("Create Fehler : " & ex.Message)
+            If Not sw Is Nothing Then sw.Close()
         End Try
 
     End Sub

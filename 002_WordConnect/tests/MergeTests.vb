@@ -124,13 +124,13 @@ Public Class MergeTests
 
                 ' "Doe, Jane" turns into " Jane Doe" and the company "Weber;Anna" into "Anna Weber";
                 ' the user's own record is Hans Müller's.
-                Dim Time As Func(Of Object, String) = Function(d) Runs.Demo(FormatDateTime(d, DateFormat.ShortTime))
+                Dim ShortDate As Func(Of Object, String) = Function(d) Runs.Demo(FormatDateTime(d, DateFormat.ShortDate))
                 Dim Common As String = vbLf & "U=" & vbLf & "L=Ort" & vbLf & "M=" & Runs.Demo("Hans Müller") & vbLf & "Q=" & Runs.Demo(If(WithoutCode, "89 1234567", "+49 89 1234567"))
                 Assert.Equal({
                     "N=" & Runs.Demo(" Jane Doe") & vbLf & "C=" & Runs.Demo("Acme Ltd") & vbLf & "P=" & Runs.Demo(If(WithoutCode, "20 7946 0000", "+44 20 7946 0000")) & vbLf &
-                    "K=Yes" & vbLf & "B=" & Time(Jane("TBL_CONTACT.BIRTHDAY")) & vbLf & "I=" & Runs.Demo("Say hi  now") & Common,
+                    "K=Yes" & vbLf & "B=" & ShortDate(Jane("TBL_CONTACT.BIRTHDAY")) & vbLf & "I=" & Runs.Demo("Say hi  now") & Common,
                     "N=" & Runs.Demo("Anna Weber") & vbLf & "C=" & Runs.Demo("Anna Weber") & vbLf & "P=" & Runs.Demo("0221 987654") & vbLf &
-                    "K=No" & vbLf & "B=" & Time(Anna("TBL_CONTACT.BIRTHDAY")) & vbLf & "I=" & Common}, Runs.ShownLetter().Split(ChrW(12)))
+                    "K=No" & vbLf & "B=" & ShortDate(Anna("TBL_CONTACT.BIRTHDAY")) & vbLf & "I=" & Common}, Runs.ShownLetter().Split(ChrW(12)))
             End Using
         Next
     End Sub
