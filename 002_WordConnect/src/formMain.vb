@@ -126,14 +126,14 @@ Public Class formMain
         Me.Cursor = Cursors.WaitCursor
 
         If Me.optCurrentLookUp.Checked Then
-            ' The third argument cuts the last four characters from the file name: "Brief.adt"
-            ' gives "Brief", and "Brief.docx" gives "Brief.". The last argument is True only when
-            ' history, attachment and current contact are all selected.
-            WM.Start(objInfo.FullName, enumSource.CurrentLookup, objInfo.Name.Substring(0, objInfo.Name.Length - 4), chkCreateHistory.Checked And chkAttachment.Checked And optCurrentContact.Checked)
+            ' The third argument is the file name without its extension: "Brief.adt" and
+            ' "Brief.docx" give "Brief". The last argument is True only when history, attachment
+            ' and current contact are all selected.
+            WM.Start(objInfo.FullName, enumSource.CurrentLookup, IO.Path.GetFileNameWithoutExtension(objInfo.Name), chkCreateHistory.Checked And chkAttachment.Checked And optCurrentContact.Checked)
         ElseIf Me.optAllContacts.Checked Then
-            WM.Start(objInfo.FullName, enumSource.AllContacts, objInfo.Name.Substring(0, objInfo.Name.Length - 4), chkCreateHistory.Checked And chkAttachment.Checked And optCurrentContact.Checked)
+            WM.Start(objInfo.FullName, enumSource.AllContacts, IO.Path.GetFileNameWithoutExtension(objInfo.Name), chkCreateHistory.Checked And chkAttachment.Checked And optCurrentContact.Checked)
         ElseIf Me.optCurrentContact.Checked Then
-            WM.Start(objInfo.FullName, enumSource.CurrentContact, objInfo.Name.Substring(0, objInfo.Name.Length - 4), chkCreateHistory.Checked And chkAttachment.Checked And optCurrentContact.Checked)
+            WM.Start(objInfo.FullName, enumSource.CurrentContact, IO.Path.GetFileNameWithoutExtension(objInfo.Name), chkCreateHistory.Checked And chkAttachment.Checked And optCurrentContact.Checked)
         End If
 
         If chkCreateHistory.Checked Then
@@ -235,7 +235,7 @@ Public Class formMain
 
         Try
             If (Me.chkAttachment.Checked) And (Me.optCurrentContact.Checked) Then
-                A = AM.AppFramework.SupplementalFileManager.CreateAttachment(Act.Framework.SupplementalFiles.AttachmentMate.History, WM.WDocSaveName, objInfo.Name.Substring(0, objInfo.Name.Length - 4), False)
+                A = AM.AppFramework.SupplementalFileManager.CreateAttachment(Act.Framework.SupplementalFiles.AttachmentMate.History, WM.WDocSaveName, IO.Path.GetFileNameWithoutExtension(objInfo.Name), False)
             Else
                 A = Nothing
             End If
@@ -244,12 +244,13 @@ Public Class formMain
         End Try
 
         For Each MType In AM.AppFramework.Histories.GetHistoryTypes
-            ' Only history type ID 5 ends the search early. The check further down skips creating
-            ' histories when no type was assigned.
+            ' Only history type ID 5 is taken. The check further down skips creating histories
+            ' when the database has no such type.
             If MType.HistoryTypeId = 5 Then
                 Exit For
             End If
         Next
+        If Not MType Is Nothing AndAlso MType.HistoryTypeId <> 5 Then MType = Nothing
 
         Dim fw As Act.Framework.ActFramework
         ' This choice must stay paired with the LogOff below. Only a framework created by
@@ -260,7 +261,7 @@ Public Class formMain
             fw = GetFramework()
         End If
 
-        If Not MType Is Nothing Then
+        If Not MType Is Nothing And fw.IsLoggedOn Then
 
             Me.WM_ProgressBar(0)
 
@@ -355,8 +356,9 @@ Public Class formMain
     Private Function GetFramework() As Act.Framework.ActFramework
 
         Dim ActFramework As New Act.Framework.ActFramework
-        ' The loop ends only on a successful logon. Each failure asks for a password, stores it
-        ' through Config, and tries again. An empty input from InputBox also tries again.
+        ' The loop ends on a successful logon. Each failure asks for a password, stores it
+        ' through Config, and tries again. An empty or cancelled input ends it without a logon,
+        ' and CreateHistory then writes no entries.
         While Not ActFramework.IsLoggedOn
             Dim PassWord As String = AM.Config.ReadUserPassword(AM.AppFramework.CurrentUser.UserLogOn)
 
@@ -367,6 +369,7 @@ Public Class formMain
 
             If Not ActFramework.IsLoggedOn Then
                 EnterPassword()
+                If AM.Config.ReadUserPassword(AM.AppFramework.CurrentUser.UserLogOn) = "" Then Exit While
             End If
 
         End While

@@ -57,4 +57,13 @@ Public Class LogonTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AnEmptyOrCancelledPasswordEndsTheTriesWithoutEntries()
+        Using t As New TestHost(HistoryRun)
+            SeparateLogon(t)
+
+            Assert.Empty(Run(t, "falsch", ""))
+        End Using
+    End Sub
+
 End Class
