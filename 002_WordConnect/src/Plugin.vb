@@ -52,6 +52,7 @@ Public Class Plugin
         End If
         Dim fM As New formMain(AM)
         fM.ShowDialog(Form.ActiveForm)
+        fM.Dispose()
     End Sub
 
 #Region "ActEvents"

@@ -74,9 +74,9 @@ Public Class WordManager
     Sub CloseDocAndApp()
         Try
             WDoc.Close(False)
-            WDoc = Nothing
         Catch ex As System.Exception
         End Try
+        WDoc = Nothing
         Try
             ' Word is quit only when no other documents remain open in it.
             If Word.Documents.Count = 0 Then
@@ -117,6 +117,7 @@ Public Class WordManager
             field.ShowCodes = False
 
         Catch ex As System.Exception
+            Throw
 
         End Try
 
