@@ -364,12 +364,12 @@ Public Class WordConnectManager
 
                 AM.Log("Name and Time")
                 Dim j As Integer
-                Dim Jj As Integer = Word.Documents.Count
-                For j = 1 To Jj
+                Dim DocCount As Integer = Word.Documents.Count
+                For j = 1 To DocCount
                     Try
                         AM.Log(CStr(j) & " -> " & Word.Documents(j).Name)
-                        Dim foo As DateTime = StartTime.AddSeconds(-(StartTime.Second + 1))
-                        If foo <= CDate(Word.Documents(j).BuiltInDocumentProperties("Creation date").Value) _
+                        Dim EarliestCreation As DateTime = StartTime.AddSeconds(-(StartTime.Second + 1))
+                        If EarliestCreation <= CDate(Word.Documents(j).BuiltInDocumentProperties("Creation date").Value) _
                             And (CStr(Word.Documents(j).Name).StartsWith("Serienbrief") _
                             Or CStr(Word.Documents(j).Name).StartsWith("Mailmerge")) Then
                             AM.Log("Set " & CStr(j) & " -> " & Word.Documents(j).Name)
@@ -383,12 +383,12 @@ Public Class WordConnectManager
 
                 If Doc Is Nothing Then
                     AM.Log("Only Time")
-                    Jj = Word.Documents.Count
-                    For j = 1 To Jj
+                    DocCount = Word.Documents.Count
+                    For j = 1 To DocCount
                         Try
                             AM.Log(CStr(j) & " -> " & Word.Documents(j).Name)
-                            Dim foo As DateTime = StartTime.AddSeconds(-(StartTime.Second + 1))
-                            If foo <= CDate(Word.Documents(j).BuiltInDocumentProperties("Creation date").Value) Then
+                            Dim EarliestCreation As DateTime = StartTime.AddSeconds(-(StartTime.Second + 1))
+                            If EarliestCreation <= CDate(Word.Documents(j).BuiltInDocumentProperties("Creation date").Value) Then
                                 AM.Log("Set " & CStr(j) & " -> " & Word.Documents(j).Name)
                                 Doc = Word.Documents(j)
                                 Exit For
@@ -582,7 +582,7 @@ Public Class WordConnectManager
         ' Unsere Datenliste generieren
         ' Dafür holen wir alle Daten
         ' die Datenquelle anhand der Einstellung
-        Dim Mutter As String = Chr(34)
+        Dim Quote As String = Chr(34)
         Dim Contacts As Act.Framework.Contacts.ContactList
         Dim sw As StreamWriter = Nothing
         Try
@@ -643,7 +643,7 @@ Public Class WordConnectManager
             Try
                 FeldListe = ""
                 For k = 0 To Fields.Count - 1
-                    FeldListe &= Mutter & "F" & Mutter & k.ToString & ";"
+                    FeldListe &= Quote & "F" & Quote & k.ToString & ";"
                 Next
                 If FeldListe.Length > 0 Then FeldListe = FeldListe.Substring(0, FeldListe.Length - 1)
                 sw.WriteLine(FeldListe)
@@ -677,7 +677,7 @@ Public Class WordConnectManager
                     AM.Log("Feld->" & ActField)
                     ' The prefix decides the source: MY_ reads the user's own record, L_ writes
                     ' the field's display name, EMPTY1/EMPTY2 write "EX", and anything else reads
-                    ' the current contact. Every branch ends at myLabel3.
+                    ' the current contact. Every branch ends at AppendValue.
                     If ActField.ToUpper.StartsWith("MY_") Then
                         Try
                             ' "___" is turned back into "." to undo GetActField, e.g.
@@ -712,12 +712,12 @@ Public Class WordConnectManager
                                     ActFieldValue = ActFieldValue.Substring(PosKomma + 1) & " " & ActFieldValue.Substring(0, PosKomma)
                                 End If
                             End If
-                            GoTo myLabel3
+                            GoTo AppendValue
                         Catch ex4 As Exception
                             ' Fehleinschätzung -> Wert ist leer.
                             ' Erstmal, damit die Zeile erzeugt werden kann.
                             ActFieldValue = ""
-                            GoTo myLabel3
+                            GoTo AppendValue
                         End Try
                     End If
 
@@ -728,19 +728,19 @@ Public Class WordConnectManager
                         Try
                             ContactFieldDesc = AM.AppFramework.Contacts.GetContactFieldDescriptor(ActField.Substring(2).Replace("___", "."), True)
                             ActFieldValue = ContactFieldDesc.DisplayName
-                            GoTo myLabel3
+                            GoTo AppendValue
                         Catch ex5 As Exception
                             ' Fehleinschätzung -> Wert ist leer.
                             ' Erstmal, damit die Zeile erzeugt werden kann.
                             ActFieldValue = ""
-                            GoTo myLabel3
+                            GoTo AppendValue
                         End Try
                     End If
 
                     ' EMPTY1 und EMPTY2 kann es bei AC! sonst nicht geben
                     If ActField.ToUpper = "EMPTY1" Or ActField.ToUpper = "EMPTY2" Then
                         ActFieldValue = "EX"
-                        GoTo myLabel3
+                        GoTo AppendValue
                     End If
 
                     Try
@@ -777,7 +777,7 @@ Public Class WordConnectManager
                         ActFieldValue = ""
                     End Try
 ' All branches meet here, and a missing value is written as an empty string.
-myLabel3:
+AppendValue:
                     If ActFieldValue Is Nothing Then ActFieldValue = ""
 
                     ' Die Chars löschen, die Word und Act!-field
@@ -800,7 +800,7 @@ myLabel3:
                         ActFieldValue = nxl_gay
                     End If
 
-                    FeldListe &= Mutter & ActFieldValue & Mutter & ";"
+                    FeldListe &= Quote & ActFieldValue & Quote & ";"
                     AM.Log("Wert : " & ActFieldValue)
                 Next
                 If FeldListe.Length > 0 Then FeldListe = FeldListe.Substring(0, FeldListe.Length - 1)
