@@ -155,8 +155,7 @@ Public Class formMain
                         Try
 
                             If Not WM.WDocSaveName = "" Then
-                                Dim proc As New System.Diagnostics.Process
-                                proc = Process.Start(WM.WDocSaveName)
+                                Process.Start(WM.WDocSaveName)
                                 GC.Collect()
                                 For i As Integer = 1 To 500
                                     Application.DoEvents()
@@ -182,8 +181,7 @@ Public Class formMain
                         Try
 
                             If Not WM.WDocSaveName = "" Then
-                                Dim proc As New System.Diagnostics.Process
-                                proc = Process.Start(WM.WDocSaveName)
+                                Process.Start(WM.WDocSaveName)
                                 GC.Collect()
                                 For i As Integer = 1 To 500
                                     Application.DoEvents()
@@ -226,7 +224,7 @@ Public Class formMain
 
     Private Sub CreateHistory()
         ' Das eingangsprotokoll ausfüllen
-        Dim NewToDo As Act.Framework.Histories.History
+        Dim NewHistory As Act.Framework.Histories.History
         Dim MType As Act.Framework.Histories.HistoryType
         Dim objInfo As New IO.FileInfo(Me.txtTemplate.Text)
         Dim Betreff As String = Me.txtRegarding.Text.Trim
@@ -311,12 +309,11 @@ Public Class formMain
 
                 ' The entry is written through fw, which may be a separate logon, while the
                 ' contact and company lists come from AM.AppFramework.
-                NewToDo = fw.Histories.CreateHistory(AM.AppFramework.Contacts.GetContactAsContactList(contact), Me.MG, Comp, Guid.Empty, MType, False, Now, Now, Betreff, "", A)
+                NewHistory = fw.Histories.CreateHistory(AM.AppFramework.Contacts.GetContactAsContactList(contact), Me.MG, Comp, Guid.Empty, MType, False, Now, Now, Betreff, "", A)
 
-                Dim Attachment As String = ""
-                Attachment = CStr(AM.nz(NewToDo.AttachmentFileName, ""))
+                Dim Attachment As String = CStr(AM.nz(NewHistory.AttachmentFileName, ""))
 
-                NewToDo = Nothing
+                NewHistory = Nothing
                 ' A is cleared after the first history, so the attachment is linked to one history
                 ' entry at most.
                 A = Nothing
@@ -328,8 +325,7 @@ Public Class formMain
                 System.Threading.Thread.SpinWait(1000)
 
                 If Not Attachment = "" Then
-                    Dim proc As New System.Diagnostics.Process
-                    proc = Process.Start(Attachment)
+                    Process.Start(Attachment)
                 End If
 
             Next
@@ -385,8 +381,7 @@ Public Class formMain
         Else
             PW = InputBox("Please enter your Act7 password" & ChrW(10) & "(Will be used for creating the history entries).", "Word Connect")
         End If
-        Dim Config As Config = AM.Config
-        Config.WriteUserPassword(AM.AppFramework.CurrentUser.UserLogOn, PW)
+        AM.Config.WriteUserPassword(AM.AppFramework.CurrentUser.UserLogOn, PW)
     End Sub
 
     Private Sub WM_ProgressBar(ByVal Percent As Integer) Handles WM.ProgressBar
@@ -404,7 +399,7 @@ Public Class formMain
     End Sub
 #End Region
 
-#Region "graphicsapplication MODUS"
+#Region " File-Dialog "
 
     Private Sub ChooseFile()
 
