@@ -28,19 +28,19 @@ Public Class Plugin
         If AM.Config.PreStartOnStartUp Then
             Try
                 Try
-                    Dim ob = GetObject(, "WORD.APPLICATION")
-                Catch jh As System.Exception
+                    GetObject(, "WORD.APPLICATION")
+                Catch ex As System.Exception
                     Try
                         If AM.Config.PreStartWord Then
                             AM.Log("xPreStartWord")
                             Dim Path As String
                             Path = AM.GetWinWordPath()
                             AM.Log("xPath -> " & Path)
-                            Shell(Path, 1)
+                            Shell(Path, AppWinStyle.NormalFocus)
                             AM.Log("xStarted Go On")
                             Try
                                 AM.Log("xGetObject 2")
-                                Dim ob = GetObject(, "WORD.APPLICATION")
+                                GetObject(, "WORD.APPLICATION")
                             Catch
                             End Try
                         End If
