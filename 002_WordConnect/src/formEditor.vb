@@ -34,7 +34,7 @@ Public Class formEditor
 #Region " Fields "
 
 	Private AM As ActManager
-	Private T As String
+	Private TemplatePath As String
 	Private DT As DataTable
 	Private row As DataRow
 	Private WM As WordConnect.WordManager
@@ -49,7 +49,7 @@ Public Class formEditor
 
 		' Fügen Sie Initialisierungen nach dem InitializeComponent()-Aufruf hinzu.
 		AM = ActManager
-		T = Template
+		TemplatePath = Template
 	End Sub
 
 	Private Sub formEditor_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
@@ -75,16 +75,15 @@ Public Class formEditor
 
 #Region " Methods "
 
-    'Codecleaner:ignore=parameter
 	Private Sub Init()
 		FillGrid()
 		WM = New WordManager
 		WM.CreateWord()
 		' An empty template name opens a new document instead.
-		If (T = "") Then
+		If (TemplatePath = "") Then
 			WM.CreateNewDocument()
 		Else
-			WM.LoadTemplate(T)
+			WM.LoadTemplate(TemplatePath)
 		End If
 		WM.ShowWord()
 	End Sub
