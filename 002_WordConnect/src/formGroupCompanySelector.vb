@@ -277,15 +277,15 @@ Public Class formGroupCompanySelector
 
         Letters = "ABCDEFGHIJKLMNOPQRSTUVWXYZ*"
         For i = 0 To Letters.Length - 1
-            Dim IndexNode2 As New Node
-            IndexNode2.Text = Letters.Substring(i, 1)
-            IndexNode2.Tag = Guid.Empty
-            IndexNode2.ImageIndex = 0
-            IndexNode2.FlagVisible = False
-            IndexNode2.Tooltip = ""
-            IndexNode2.CheckBoxVisible = False
-            IndexNode.Nodes.Add(IndexNode2)
-            IndexChar(i) = IndexNode2
+            Dim LetterNode As New Node
+            LetterNode.Text = Letters.Substring(i, 1)
+            LetterNode.Tag = Guid.Empty
+            LetterNode.ImageIndex = 0
+            LetterNode.FlagVisible = False
+            LetterNode.Tooltip = ""
+            LetterNode.CheckBoxVisible = False
+            IndexNode.Nodes.Add(LetterNode)
+            IndexChar(i) = LetterNode
         Next
 
         ' Reparenting a node removes it from this collection, so the loop runs backwards over the
