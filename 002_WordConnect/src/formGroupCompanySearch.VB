@@ -94,7 +94,6 @@ Public Class formGroupCompanySearch
 		' Suche durchführen
 		' -----------------------------------------
 
-		Dim FCs(0) As Act.Framework.FilterClause
 		Dim ROW As DataRow
 
 		If SM = enumSelectorMode.Companies Then

@@ -69,8 +69,6 @@ namespace Act.Framework
         public string UserLogOn { get; }
     }
 
-    public class FilterClause { }
-
     /// <summary>Sorts a list by a descriptor's value; honoured by every method taking SortCriteria[].</summary>
     public class SortCriteria
     {
