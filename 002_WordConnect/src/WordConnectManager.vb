@@ -782,9 +782,9 @@ AppendValue:
 
                     ' Die Chars löschen, die Word und Act!-field
                     ' nicht abkönnen
-                    ActFieldValue = ActFieldValue.Replace(Chr(13), " ")
-                    ActFieldValue = ActFieldValue.Replace(Chr(10), " ")
-                    ActFieldValue = ActFieldValue.Replace(Chr(34), "")
+                    ActFieldValue = ActFieldValue.Replace(vbCr, " ")
+                    ActFieldValue = ActFieldValue.Replace(vbLf, " ")
+                    ActFieldValue = ActFieldValue.Replace(Quote, "")
 
                     If Not AM.gLicenser.Licensed Then
                         Dim nxl_gay As String = ""

@@ -377,9 +377,9 @@ Public Class formMain
     Private Sub EnterPassword()
         Dim PW As String
         If AM.GetLanguage = enumActVersion.German Then
-            PW = InputBox("Bitte geben Sie Ihr Act7 Passwort ein" & ChrW(10) & "(Wird für das Anlegen der Protokolle benötigt.).", "Word Connect")
+            PW = InputBox("Bitte geben Sie Ihr Act7 Passwort ein" & vbLf & "(Wird für das Anlegen der Protokolle benötigt.).", "Word Connect")
         Else
-            PW = InputBox("Please enter your Act7 password" & ChrW(10) & "(Will be used for creating the history entries).", "Word Connect")
+            PW = InputBox("Please enter your Act7 password" & vbLf & "(Will be used for creating the history entries).", "Word Connect")
         End If
         AM.Config.WriteUserPassword(AM.AppFramework.CurrentUser.UserLogOn, PW)
     End Sub
@@ -604,7 +604,7 @@ Public Class formMain
         ' from being processed further.
         If AM.Config.KeyStart Then
             Select Case e.KeyChar
-                Case ChrW(13)
+                Case vbCr
                     Start()
                     e.Handled = True
             End Select
